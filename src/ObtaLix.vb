@@ -82,10 +82,10 @@ Public Class ObtaLix
 
             itemCode = "2"
             printParams.Add("gDate", Print_TransactionDate)
-            printParams.Add("gNumber", Print_TransactionNumber)
-            printParams.Add("SCode", Print_ToStoreCode)
-            printParams.Add("FSCode", Print_StoreCode)
-            printParams.Add("BSeries", Print_TransactionSeries)
+            printParams("gNumber") = Print_TransactionNumber
+            printParams("SCode") = Print_ToStoreCode
+            printParams("FSCode") = Print_StoreCode
+            printParams("BSeries") = Print_TransactionSeries
             strFromDetailsXML = ToPrintHelper.GetGarmentTransferOutCopyDetail4Print(Con, printParams, 0, "0.00", "0.00")
 
             itemCode = "3"

@@ -21,14 +21,6 @@ Public Class WebForm1
             ViewState("TerminalNumber") = Request.Form("TerminalNumber")
             ViewState("TransferOutSeries") = Request.Form("TransferOutSeries")
         End If
-        ViewState("gDate") = "02-FEB-2017"
-        ViewState("gNumber") = 3
-        ViewState("gScode") = 1
-        ViewState("FromStore") = 9
-        ViewState("Type") = "Transfer Out Copy"
-        ViewState("PlugFormatText") = "ObtaLix"
-        ViewState("TerminalNumber") = 1
-        ViewState("TransferOutSeries") = "TO"
         Try
             con = Helper.GetConnection
             If con.State <> ConnectionState.Open Then
