@@ -3,8 +3,9 @@
 # localhost through fastcgi-mono-server4 behind nginx.
 set -euo pipefail
 cd "$(dirname "$0")"
-PORT=${PORT:-8088}
-FASTCGI_PORT=${FASTCGI_PORT:-9081}
+PORT=8088
+FASTCGI_PORT=9081
+export PGOPTIONS="-c client_min_messages=warning"
 
 dotnet build src -v q -nologo
 
