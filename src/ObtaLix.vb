@@ -911,6 +911,10 @@ Public Class ObtaLix
 
         Catch ex As Exception
             Throw ex
+        Finally
+            If Con IsNot Nothing Then
+                Con.Close()
+            End If
         End Try
     End Function
 

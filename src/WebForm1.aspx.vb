@@ -29,7 +29,7 @@ Public Class WebForm1
             ' ErrChk records the last step started (5 to 8), and the catch appends it to the error
             ' text so the failing step can be identified.
             ErrChk = "5"
-            Itip = TOPrintFormatFactory.PlugFormat("ObtaLix")
+            Itip = TOPrintFormatFactory.PlugFormat(ViewState("PlugFormatText"))
             ErrChk = "6"
             Itip.TransactionDate = ViewState("gDate")
             Itip.TransactionNumber = ViewState("gNumber")
@@ -50,7 +50,7 @@ Public Class WebForm1
             lblResult.Visible = True
             ' The step code and PlugFormatText are joined with no separator, so a failure in
             ' CreatePrint ends the message with "8ObtaLix".
-            Throw New System.ApplicationException("Show To Page" + ex.Message + " ErrChkTransferOut : " + ErrChk & ViewState("PlugFormatText"))
+            Throw New System.ApplicationException("Show To Page" + ex.Message + " ErrChkTransferOut : " + ErrChk & ViewState("PlugFormatText"), ex)
         Finally
             ' Con stays Nothing if GetConnection throws, so it is closed only when it exists.
             If Con IsNot Nothing Then

@@ -38,6 +38,8 @@ Public Class ObtaLixTests
             {report.cellTotalQty.Text, report.CellSubTotal1.Text, report.CellSubTotal3.Text, report.CellRoundOff.Text, report.cellTotalAmount.Text})
         Assert.Equal("Two Thousand Nine Hundred Twenty Five", report.lblAmtInWords.Text)
         Assert.NotEqual(Color.Red, report.ForeColor)
+        ' Each print releases its connection: more prints than the pool holds still succeed.
+        For i = 1 To 100 : Print(3, 9, 1) : Next
     End Sub
 
     <Fact>
