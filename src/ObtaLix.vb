@@ -589,13 +589,13 @@ Public Class ObtaLix
                             ' left half stays "3", the right half becomes 0 + 2, giving "3/2". The
                             ' price row becomes "<left price>/<this price>", for example
                             ' "499/399".
-                            dt.Rows(index)("Size2") = CType(variationarray(0) & CStr(CDbl(P_Size1) + Qty), String)
+                            dt.Rows(index)("Size2") = variationarray(0) & CStr(CDbl(P_Size1) + Qty)
                             If qtyarray(0) = "" Then
                                 qtyarray(0) = "0/"
                             Else
                                 qtyarray(0) = qtyarray(0) + "/"
                             End If
-                            dt.Rows(index + 1)("Size2") = CType(qtyarray(0) & CStr(Price), String)
+                            dt.Rows(index + 1)("Size2") = qtyarray(0) & CStr(Price)
                         Else
                             ' A size with a plain number in this column, such as M here, is summed
                             ' without a "/". If a cell already holds "a/b", CDbl of the left part
@@ -640,13 +640,13 @@ Public Class ObtaLix
                             Else
                                 variationarray(0) = variationarray(0) + "/"
                             End If
-                            dt.Rows(index)("Size3") = CType(variationarray(0) & CStr(CDbl(P_Size1) + Qty), String)
+                            dt.Rows(index)("Size3") = variationarray(0) & CStr(CDbl(P_Size1) + Qty)
                             If qtyarray(0) = "" Then
                                 qtyarray(0) = "0/"
                             Else
                                 qtyarray(0) = qtyarray(0) + "/"
                             End If
-                            dt.Rows(index + 1)("Size3") = CType(qtyarray(0) & CStr(Price), String)
+                            dt.Rows(index + 1)("Size3") = qtyarray(0) & CStr(Price)
                         End If
 
                     ElseIf Size = "44" Or Size = "34" Or Size = "90" Or Size = "XL" Then
@@ -685,13 +685,13 @@ Public Class ObtaLix
                             Else
                                 variationarray(0) = variationarray(0) + "/"
                             End If
-                            dt.Rows(index)("Size4") = CType(variationarray(0) & CStr(CDbl(P_Size1) + Qty), String)
+                            dt.Rows(index)("Size4") = variationarray(0) & CStr(CDbl(P_Size1) + Qty)
                             If qtyarray(0) = "" Then
                                 qtyarray(0) = "0/"
                             Else
                                 qtyarray(0) = qtyarray(0) + "/"
                             End If
-                            dt.Rows(index + 1)("Size4") = CType(qtyarray(0) & CStr(Price), String)
+                            dt.Rows(index + 1)("Size4") = qtyarray(0) & CStr(Price)
                         End If
 
                     ElseIf Size = "46" Or Size = "36" Or Size = "95" Or Size = "XXL" Then
@@ -730,13 +730,13 @@ Public Class ObtaLix
                             Else
                                 variationarray(0) = variationarray(0) + "/"
                             End If
-                            dt.Rows(index)("Size5") = CType(variationarray(0) & CStr(CDbl(P_Size1) + Qty), String)
+                            dt.Rows(index)("Size5") = variationarray(0) & CStr(CDbl(P_Size1) + Qty)
                             If qtyarray(0) = "" Then
                                 qtyarray(0) = "0/"
                             Else
                                 qtyarray(0) = qtyarray(0) + "/"
                             End If
-                            dt.Rows(index + 1)("Size5") = CType(qtyarray(0) & CStr(Price), String)
+                            dt.Rows(index + 1)("Size5") = qtyarray(0) & CStr(Price)
                         End If
 
                     ElseIf Size = "38" Or Size = "100" Then
@@ -784,13 +784,13 @@ Public Class ObtaLix
                             Else
                                 variationarray(0) = variationarray(0) + "/"
                             End If
-                            dt.Rows(index)("Size1") = CType(variationarray(0) & CStr(CDbl(P_Size1) + Qty), String)
+                            dt.Rows(index)("Size1") = variationarray(0) & CStr(CDbl(P_Size1) + Qty)
                             If qtyarray(0) = "" Then
                                 qtyarray(0) = "0/"
                             Else
                                 qtyarray(0) = qtyarray(0) + "/"
                             End If
-                            dt.Rows(index + 1)("Size1") = CType(qtyarray(0) & CStr(Price), String)
+                            dt.Rows(index + 1)("Size1") = qtyarray(0) & CStr(Price)
                         Else
                             dt.Rows(index)("Size1") = CDbl(variationarray(0)) + Qty
                             dt.Rows(index + 1)("Size1") = Price
