@@ -22,9 +22,9 @@ Public Class WebForm1
             ViewState("TransferOutSeries") = Request.Form("TransferOutSeries")
         End If
         Try
-            con = Helper.GetConnection
-            If con.State <> ConnectionState.Open Then
-                con.Open()
+            Con = Helper.GetConnection
+            If Con.State <> ConnectionState.Open Then
+                Con.Open()
             End If
             ' ErrChk records the last step started (5 to 8), and the catch appends it to the error
             ' text so the failing step can be identified.
