@@ -45,7 +45,7 @@ Public Class ObtaLix
 
         Dim itemCode As String = "1"
         Dim variationarray As String()
-        Dim qtyarray As String()
+        Dim priceArray As String()
 
         Dim strFromDetailsXML, strCustomerDetailXML As String
 
@@ -509,7 +509,7 @@ Public Class ObtaLix
             dt.Columns.Add(New DataColumn("TotalAmount", System.Type.GetType("System.Decimal")))
             Dim dr As DataRow
             Dim dr1 As DataRow
-            Dim delRow As DataRow
+            Dim blankRow As DataRow
             Dim sNo As Integer = 1
             Dim index As Integer
 
@@ -548,17 +548,17 @@ Public Class ObtaLix
                         initial_Size = IIf(Not dt.Rows(index)("Size2") Is System.DBNull.Value, dt.Rows(index)("Size2"), 0)
                         variationarray = initial_Size.Split("/"c)
                         P_Size2 = IIf(Not dt.Rows(index + 1)("Size2") Is System.DBNull.Value, dt.Rows(index + 1)("Size2"), 0)
-                        qtyarray = P_Size2.Split("/"c)
+                        priceArray = P_Size2.Split("/"c)
 
                         If variationarray.Count = 1 Then
                             P_Size1 = 0
                         Else
                             P_Size1 = variationarray(1)
                         End If
-                        If qtyarray.Count = 1 Then
+                        If priceArray.Count = 1 Then
                             P_Size3 = 0
                         Else
-                            P_Size3 = qtyarray(1)
+                            P_Size3 = priceArray(1)
                         End If
                         If Size = "80" Or Size = "40" Then
                             If CDbl(P_Size1) = 0 Then
@@ -590,12 +590,12 @@ Public Class ObtaLix
                             ' price row becomes "<left price>/<this price>", for example
                             ' "499/399".
                             dt.Rows(index)("Size2") = variationarray(0) & CStr(CDbl(P_Size1) + Qty)
-                            If qtyarray(0) = "" Then
-                                qtyarray(0) = "0/"
+                            If priceArray(0) = "" Then
+                                priceArray(0) = "0/"
                             Else
-                                qtyarray(0) = qtyarray(0) + "/"
+                                priceArray(0) = priceArray(0) + "/"
                             End If
-                            dt.Rows(index + 1)("Size2") = qtyarray(0) & CStr(Price)
+                            dt.Rows(index + 1)("Size2") = priceArray(0) & CStr(Price)
                         Else
                             ' A size with a plain number in this column, such as M here, is summed
                             ' without a "/". If a cell already holds "a/b", CDbl of the left part
@@ -609,17 +609,17 @@ Public Class ObtaLix
                         initial_Size = IIf(Not dt.Rows(index)("Size3") Is System.DBNull.Value, dt.Rows(index)("Size3"), 0)
                         variationarray = initial_Size.Split("/"c)
                         P_Size2 = IIf(Not dt.Rows(index + 1)("Size3") Is System.DBNull.Value, dt.Rows(index + 1)("Size3"), 0)
-                        qtyarray = P_Size2.Split("/"c)
+                        priceArray = P_Size2.Split("/"c)
 
                         If variationarray.Count = 1 Then
                             P_Size1 = 0
                         Else
                             P_Size1 = variationarray(1)
                         End If
-                        If qtyarray.Count = 1 Then
+                        If priceArray.Count = 1 Then
                             P_Size3 = 0
                         Else
-                            P_Size3 = qtyarray(1)
+                            P_Size3 = priceArray(1)
                         End If
                         If Size = "42" Or Size = "85" Then
                             If CDbl(P_Size1) = 0 Then
@@ -641,12 +641,12 @@ Public Class ObtaLix
                                 variationarray(0) = variationarray(0) + "/"
                             End If
                             dt.Rows(index)("Size3") = variationarray(0) & CStr(CDbl(P_Size1) + Qty)
-                            If qtyarray(0) = "" Then
-                                qtyarray(0) = "0/"
+                            If priceArray(0) = "" Then
+                                priceArray(0) = "0/"
                             Else
-                                qtyarray(0) = qtyarray(0) + "/"
+                                priceArray(0) = priceArray(0) + "/"
                             End If
-                            dt.Rows(index + 1)("Size3") = qtyarray(0) & CStr(Price)
+                            dt.Rows(index + 1)("Size3") = priceArray(0) & CStr(Price)
                         End If
 
                     ElseIf Size = "44" Or Size = "34" Or Size = "90" Or Size = "XL" Then
@@ -654,17 +654,17 @@ Public Class ObtaLix
                         initial_Size = IIf(Not dt.Rows(index)("Size4") Is System.DBNull.Value, dt.Rows(index)("Size4"), 0)
                         variationarray = initial_Size.Split("/"c)
                         P_Size2 = IIf(Not dt.Rows(index + 1)("Size4") Is System.DBNull.Value, dt.Rows(index + 1)("Size4"), 0)
-                        qtyarray = P_Size2.Split("/"c)
+                        priceArray = P_Size2.Split("/"c)
 
                         If variationarray.Count = 1 Then
                             P_Size1 = 0
                         Else
                             P_Size1 = variationarray(1)
                         End If
-                        If qtyarray.Count = 1 Then
+                        If priceArray.Count = 1 Then
                             P_Size3 = 0
                         Else
-                            P_Size3 = qtyarray(1)
+                            P_Size3 = priceArray(1)
                         End If
                         If Size = "44" Or Size = "90" Then
                             If CDbl(P_Size1) = 0 Then
@@ -686,12 +686,12 @@ Public Class ObtaLix
                                 variationarray(0) = variationarray(0) + "/"
                             End If
                             dt.Rows(index)("Size4") = variationarray(0) & CStr(CDbl(P_Size1) + Qty)
-                            If qtyarray(0) = "" Then
-                                qtyarray(0) = "0/"
+                            If priceArray(0) = "" Then
+                                priceArray(0) = "0/"
                             Else
-                                qtyarray(0) = qtyarray(0) + "/"
+                                priceArray(0) = priceArray(0) + "/"
                             End If
-                            dt.Rows(index + 1)("Size4") = qtyarray(0) & CStr(Price)
+                            dt.Rows(index + 1)("Size4") = priceArray(0) & CStr(Price)
                         End If
 
                     ElseIf Size = "46" Or Size = "36" Or Size = "95" Or Size = "XXL" Then
@@ -699,17 +699,17 @@ Public Class ObtaLix
                         initial_Size = IIf(Not dt.Rows(index)("Size5") Is System.DBNull.Value, dt.Rows(index)("Size5"), 0)
                         variationarray = initial_Size.Split("/"c)
                         P_Size2 = IIf(Not dt.Rows(index + 1)("Size5") Is System.DBNull.Value, dt.Rows(index + 1)("Size5"), 0)
-                        qtyarray = P_Size2.Split("/"c)
+                        priceArray = P_Size2.Split("/"c)
 
                         If variationarray.Count = 1 Then
                             P_Size1 = 0
                         Else
                             P_Size1 = variationarray(1)
                         End If
-                        If qtyarray.Count = 1 Then
+                        If priceArray.Count = 1 Then
                             P_Size3 = 0
                         Else
-                            P_Size3 = qtyarray(1)
+                            P_Size3 = priceArray(1)
                         End If
                         If Size = "46" Or Size = "95" Then
                             If CDbl(P_Size1) = 0 Then
@@ -731,12 +731,12 @@ Public Class ObtaLix
                                 variationarray(0) = variationarray(0) + "/"
                             End If
                             dt.Rows(index)("Size5") = variationarray(0) & CStr(CDbl(P_Size1) + Qty)
-                            If qtyarray(0) = "" Then
-                                qtyarray(0) = "0/"
+                            If priceArray(0) = "" Then
+                                priceArray(0) = "0/"
                             Else
-                                qtyarray(0) = qtyarray(0) + "/"
+                                priceArray(0) = priceArray(0) + "/"
                             End If
-                            dt.Rows(index + 1)("Size5") = qtyarray(0) & CStr(Price)
+                            dt.Rows(index + 1)("Size5") = priceArray(0) & CStr(Price)
                         End If
 
                     ElseIf Size = "38" Or Size = "100" Then
@@ -753,17 +753,17 @@ Public Class ObtaLix
                         initial_Size = IIf(Not dt.Rows(index)("Size1") Is System.DBNull.Value, dt.Rows(index)("Size1"), 0)
                         variationarray = initial_Size.Split("/"c)
                         P_Size2 = IIf(Not dt.Rows(index + 1)("Size1") Is System.DBNull.Value, dt.Rows(index + 1)("Size1"), 0)
-                        qtyarray = P_Size2.Split("/"c)
+                        priceArray = P_Size2.Split("/"c)
 
                         If variationarray.Count = 1 Then
                             P_Size1 = 0
                         Else
                             P_Size1 = variationarray(1)
                         End If
-                        If qtyarray.Count = 1 Then
+                        If priceArray.Count = 1 Then
                             P_Size3 = 0
                         Else
-                            P_Size3 = qtyarray(1)
+                            P_Size3 = priceArray(1)
                         End If
                         If Size = "75" Or Size = "39" Then
                             If CDbl(P_Size1) = 0 Then
@@ -785,12 +785,12 @@ Public Class ObtaLix
                                 variationarray(0) = variationarray(0) + "/"
                             End If
                             dt.Rows(index)("Size1") = variationarray(0) & CStr(CDbl(P_Size1) + Qty)
-                            If qtyarray(0) = "" Then
-                                qtyarray(0) = "0/"
+                            If priceArray(0) = "" Then
+                                priceArray(0) = "0/"
                             Else
-                                qtyarray(0) = qtyarray(0) + "/"
+                                priceArray(0) = priceArray(0) + "/"
                             End If
-                            dt.Rows(index + 1)("Size1") = qtyarray(0) & CStr(Price)
+                            dt.Rows(index + 1)("Size1") = priceArray(0) & CStr(Price)
                         Else
                             dt.Rows(index)("Size1") = CDbl(variationarray(0)) + Qty
                             dt.Rows(index + 1)("Size1") = Price
@@ -882,8 +882,8 @@ Public Class ObtaLix
             ' become 11 (7 blanks are added), while 11 to 19 rows get nothing.
             If dt.Rows.Count < 20 Then
                 For index = dt.Rows.Count To 10
-                    delRow = dt.NewRow
-                    dt.Rows.Add(delRow)
+                    blankRow = dt.NewRow
+                    dt.Rows.Add(blankRow)
                 Next
             End If
 
