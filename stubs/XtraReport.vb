@@ -58,10 +58,8 @@ Namespace DevExpress.XtraReports.UI
         Public Property ImageUrl As String
     End Class
 
-    ''' <summary>Binds a control's property to a column of a data source.</summary>
+    ''' <summary>Binds a control's text to a column of the report's data source.</summary>
     Public Class XRBinding
-        Public Property PropertyName As String
-        Public Property DataSource As Object
         Public Property DataMember As String
     End Class
 
@@ -69,7 +67,7 @@ Namespace DevExpress.XtraReports.UI
         Inherits List(Of XRBinding)
 
         Public Overloads Sub Add(propertyName As String, dataSource As Object, dataMember As String)
-            Add(New XRBinding With {.PropertyName = propertyName, .DataSource = dataSource, .DataMember = dataMember})
+            Add(New XRBinding With {.DataMember = dataMember})
         End Sub
     End Class
 End Namespace
